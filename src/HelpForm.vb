@@ -24,6 +24,7 @@ Partial Public Class HelpForm
     ''' SelectedIndexChanged, which needs the handler wired and the RichTextBox built.
     ''' </summary>
     Public Sub New()
+        InitializeComponent()
         Text = "Linjevakt - Hjelp"
         StartPosition = FormStartPosition.CenterParent
         MinimumSize = New Size(1100, 780)
