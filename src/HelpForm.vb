@@ -18,6 +18,10 @@ Partial Public Class HelpForm
     ''' Case-insensitive keys, so a topic string from the list finds its text whatever its casing.
     ''' </summary>
     Private ReadOnly _helpTexts As New Dictionary(Of String, String)(StringComparer.OrdinalIgnoreCase)
+    ''' <summary>
+    ''' One font per size and style, shared by every rendered line and topic.
+    ''' </summary>
+    Private ReadOnly _lineFonts As New Dictionary(Of (Single, FontStyle), Font)()
 
     ''' <summary>
     ''' BuildUi must run before LoadHelpTexts: selecting the first topic there raises
@@ -253,7 +257,10 @@ Partial Public Class HelpForm
         _rtbContent.SelectionStart = _rtbContent.TextLength
         _rtbContent.SelectionLength = 0
 
-        _rtbContent.SelectionFont = New Font("Segoe UI", fontSize, style)
+        If Not _lineFonts.ContainsKey((fontSize, style)) Then
+            _lineFonts((fontSize, style)) = New Font("Segoe UI", fontSize, style)
+        End If
+        _rtbContent.SelectionFont = _lineFonts((fontSize, style))
         _rtbContent.SelectionColor = lineColor
         _rtbContent.AppendText(lineText & Environment.NewLine)
 
