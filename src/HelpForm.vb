@@ -266,7 +266,7 @@ Partial Public Class HelpForm
 
         ' Any positive spacingAfter adds exactly one extra line feed; its size is not used.
         If spacingAfter > 0 Then
-            _rtbContent.AppendText(New String(ControlChars.Lf, 1))
+            _rtbContent.AppendText(vbLf)
         End If
     End Sub
 End Class
